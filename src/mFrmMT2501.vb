@@ -412,6 +412,8 @@ Partial Public Class mFrmMT2501
             ' Blocks until the range form closes.
             .ShowDialog()
 
+            ' Mono ignores Close on a disabled form, so the start form is enabled first.
+            Me.Enabled = True
             Me.Close()
         End With
     End Sub

@@ -1,0 +1,1 @@
+-- Test data of MT2501 (loaded after db/schema.sql).

@@ -1,0 +1,17 @@
+#!/usr/bin/env bash
+# Builds the program and its tests, starts the test database, and runs the tests under Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+bash db/start.sh tests/data.sql
+dotnet build tests/MT2501.Tests.vbproj -nologo -v q
+cd tests/bin/Debug/net48
+set +e
+MONO_IOMAP=all xvfb-run -a mono xunit.console.exe MT2501.Tests.dll -noappdomain -parallel none | tee /tmp/mt2501-tests.log
+rc=${PIPESTATUS[0]}
+set -e
+summary=$(grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*, Skipped: [0-9]*' /tmp/mt2501-tests.log | tail -1)
+total=$(echo "$summary" | sed 's/Total: \([0-9]*\).*/\1/')
+failed=$(echo "$summary" | sed 's/.*Failed: \([0-9]*\).*/\1/')
+skipped=$(echo "$summary" | sed 's/.*Skipped: \([0-9]*\).*/\1/')
+echo "$((total - failed - skipped)) passed, $failed failed, $skipped skipped"
+exit "$rc"
