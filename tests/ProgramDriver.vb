@@ -20,12 +20,34 @@ Public Class ProgramDriver
         mSteps.Enqueue(stp)
     End Sub
 
-    ''' <summary>A step done once.</summary>
+    ''' <summary>
+    ''' A step done once, from a timer of its own, so that a modal form it opens leaves the script
+    ''' running.
+    ''' </summary>
     Public Sub Act(ByVal stp As Action)
         mSteps.Enqueue(Function()
-                           stp()
+                           Dim tmr As New Windows.Forms.Timer With {.Interval = 1}
+                           AddHandler tmr.Tick, Sub()
+                                                    tmr.Stop()
+                                                    Try
+                                                        stp()
+                                                    Catch ex As Exception
+                                                        Fail(ex)
+                                                    End Try
+                                                End Sub
+                           tmr.Start()
                            Return True
                        End Function)
+    End Sub
+
+    ''' <summary>Keeps the first failure and ends the program's forms.</summary>
+    Private Sub Fail(ByVal ex As Exception)
+        If mFailure IsNot Nothing Then Exit Sub
+        mFailure = ex
+        For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
+            f.Dispose()
+        Next
+        Application.ExitThread()
     End Sub
 
     ''' <summary>Waits for the shown form of type T, then acts on it.</summary>
@@ -95,17 +117,11 @@ Public Class ProgramDriver
                                                                   mSteps.Dequeue()
                                                               End If
                                                           Catch ex As Exception
-                                                              If mFailure Is Nothing Then mFailure = ex
                                                               tmr.Stop()
-                                                              For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
-                                                                  f.Dispose()
-                                                              Next
-                                                              Application.ExitThread()
+                                                              Fail(ex)
                                                           End Try
                                                       End Sub
-                                 AddHandler Application.ThreadException, Sub(s, e)
-                                                                             If mFailure Is Nothing Then mFailure = e.Exception
-                                                                         End Sub
+                                 AddHandler Application.ThreadException, Sub(s, e) Fail(e.Exception)
                                  tmr.Start()
                                  Try
                                      body()
