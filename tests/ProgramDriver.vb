@@ -40,14 +40,9 @@ Public Class ProgramDriver
                        End Function)
     End Sub
 
-    ''' <summary>Keeps the first failure and ends the program's forms.</summary>
+    ''' <summary>Keeps the first failure; the test stops waiting for the program's thread.</summary>
     Private Sub Fail(ByVal ex As Exception)
-        If mFailure IsNot Nothing Then Exit Sub
-        mFailure = ex
-        For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
-            f.Dispose()
-        Next
-        Application.ExitThread()
+        If mFailure Is Nothing Then mFailure = ex
     End Sub
 
     ''' <summary>Waits for the shown form of type T, then acts on it.</summary>
@@ -66,6 +61,21 @@ Public Class ProgramDriver
             End Sub)
     End Sub
 
+    ''' <summary>Waits for the shown form titled strTitle, then acts on it.</summary>
+    Public Sub OnTitled(ByVal strTitle As String, ByVal stp As Action(Of Form))
+        WaitFor(Function() Titled(strTitle) IsNot Nothing)
+        Act(Sub() stp(Titled(strTitle)))
+    End Sub
+
+    Public Shared Function Titled(ByVal strTitle As String) As Form
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And f.Text = strTitle)
+    End Function
+
+    ''' <summary>Calls a control's protected event method, such as OnEnter or OnLeave, as focus does.</summary>
+    Public Shared Sub Raise(ByVal ctl As Control, ByVal strMethod As String)
+        GetType(Control).GetMethod(strMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {EventArgs.Empty})
+    End Sub
+
     Public Shared Function Shown(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
     End Function
@@ -81,9 +91,7 @@ Public Class ProgramDriver
 
     ''' <summary>Answers the open file dialog titled strTitle: with a file name it saves, with Nothing it cancels.</summary>
     Public Sub AnswerFileDialog(ByVal strTitle As String, ByVal strFile As String)
-        WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible And f.Text = strTitle))
-        Act(Sub()
-                Dim frm As Form = Application.OpenForms.Cast(Of Form).First(Function(f) f.Visible And f.Text = strTitle)
+        OnTitled(strTitle, Sub(frm)
                 Dim ctl As List(Of Control) = AllControls(frm)
                 If strFile Is Nothing Then
                     ctl.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Cancel").PerformClick()
@@ -126,12 +134,15 @@ Public Class ProgramDriver
                                  Try
                                      body()
                                  Catch ex As Exception
-                                     If mFailure Is Nothing Then mFailure = ex
+                                     If mFailure Is Nothing Then mFailure = ex : Console.Error.WriteLine("DRIVER FAIL " & ex.ToString)
                                  End Try
                                  tmr.Stop()
                              End Sub)
+        th.IsBackground = True
         th.Start()
-        th.Join()
+        Do While th.IsAlive And mFailure Is Nothing
+            th.Join(100)
+        Loop
         If mFailure IsNot Nothing Then
             Throw New Exception("program run failed", mFailure)
         End If
