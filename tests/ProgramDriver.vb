@@ -134,7 +134,7 @@ Public Class ProgramDriver
                                  Try
                                      body()
                                  Catch ex As Exception
-                                     If mFailure Is Nothing Then mFailure = ex : Console.Error.WriteLine("DRIVER FAIL " & ex.ToString)
+                                     If mFailure Is Nothing Then mFailure = ex
                                  End Try
                                  tmr.Stop()
                              End Sub)
