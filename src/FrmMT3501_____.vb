@@ -576,7 +576,8 @@ Public Class FrmMT2501_分析表示
         'クリップボードから画像を取得する
         hImage = Clipboard.GetDataObject()
         'データがビットマップ形式か調べる
-        If hImage.GetDataPresent(DataFormats.Bitmap) Then
+        ' Mono gives no clipboard object when the clipboard is empty.
+        If hImage IsNot Nothing AndAlso hImage.GetDataPresent(DataFormats.Bitmap) Then
             'ビットマップデータとして取得する
             bm = DirectCast(hImage.GetData(DataFormats.Bitmap), Bitmap)
 

@@ -229,7 +229,7 @@ Namespace DataDynamics.ActiveReports
                     bmp.SetResolution(96, 96)
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.Clear(Color.White)
-                        doc.DrawPage(g, ii)
+                        doc.DrawPage(g, ii, GraphicsUnit.Pixel, 96, 1)
                     End Using
                     Me.Controls.Add(New PictureBox With {.Name = "pic" & (ii + 1), .Image = bmp, .Size = bmp.Size, .Location = New Point(10, 10 + ii * (bmp.Height + 10))})
                 Next
@@ -261,13 +261,15 @@ Namespace DataDynamics.ActiveReports.Document
             Return If(itm.PageNo = 1, CStr(intPage + 1), If(itm.PageNo = 2, CStr(Pages.Count), itm.Text))
         End Function
 
-        ''' <summary>Draws page intPage on g, in pixels of its resolution.</summary>
-        Public Sub DrawPage(ByVal g As Graphics, ByVal intPage As Integer)
-            g.PageUnit = GraphicsUnit.Pixel
+        ''' <summary>
+        ''' Draws page intPage on g at sngScale units an inch of unit, fonts times sngFont. Text is drawn
+        ''' at a point: Mono's printing keeps only the first string drawn in a rectangle.
+        ''' </summary>
+        Public Sub DrawPage(ByVal g As Graphics, ByVal intPage As Integer, ByVal unit As GraphicsUnit, ByVal sngScale As Single, ByVal sngFont As Single)
+            g.PageUnit = unit
             g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
-            Dim sx As Single = g.DpiX, sy As Single = g.DpiY
             For Each itm As Item In Pages(intPage)
-                Dim rc As New RectangleF(itm.X * sx, itm.Y * sy, itm.W * sx, itm.H * sy)
+                Dim rc As New RectangleF(itm.X * sngScale, itm.Y * sngScale, itm.W * sngScale, itm.H * sngScale)
                 Select Case itm.Kind
                     Case "R"
                         Using br As New SolidBrush(itm.Color)
@@ -276,9 +278,11 @@ Namespace DataDynamics.ActiveReports.Document
                     Case "L"
                         g.DrawLine(Pens.Black, rc.Left, rc.Top, rc.Right, rc.Top)
                     Case Else
-                        Using fnt As New Font("IPAGothic", itm.FontSize, GraphicsUnit.Point), fmt As New StringFormat With {
-                            .Alignment = If(itm.Align = "Right", StringAlignment.Far, If(itm.Align = "Center", StringAlignment.Center, StringAlignment.Near))}
-                            g.DrawString(ItemText(itm, intPage), fnt, Brushes.Black, rc, fmt)
+                        Using fnt As New Font("IPAGothic", itm.FontSize * sngFont, GraphicsUnit.Point)
+                            Dim str As String = ItemText(itm, intPage)
+                            Dim sngW As Single = g.MeasureString(str, fnt).Width
+                            Dim sngX As Single = If(itm.Align = "Right", rc.Right - sngW, If(itm.Align = "Center", rc.Left + (rc.Width - sngW) / 2, rc.Left))
+                            g.DrawString(str, fnt, Brushes.Black, sngX, rc.Top)
                         End Using
                 End Select
             Next
@@ -289,9 +293,10 @@ Namespace DataDynamics.ActiveReports.Document
             Dim intPage As Integer = 0
             Using pd As New Drawing.Printing.PrintDocument
                 pd.PrinterSettings.PrinterName = strPrinter
-                pd.DefaultPageSettings.Landscape = PageWidth > PageHeight
                 AddHandler pd.PrintPage, Sub(s, e)
-                                             DrawPage(e.Graphics, intPage)
+                                             ' Mono prints on the paper's upright surface: a wider page is shrunk to its width.
+                                             Dim sngFit As Single = Math.Min(1, e.PageBounds.Width / (PageWidth * 100))
+                                             DrawPage(e.Graphics, intPage, GraphicsUnit.Display, 100 * sngFit, sngFit)
                                              intPage += 1
                                              e.HasMorePages = intPage < Pages.Count
                                          End Sub

@@ -68,7 +68,7 @@ Public Class ProgramDriver
     End Sub
 
     Public Shared Function Titled(ByVal strTitle As String) As Form
-        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And f.Text = strTitle)
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And Not f.InvokeRequired And f.Text = strTitle)
     End Function
 
     ''' <summary>Calls a control's protected event method, such as OnEnter or OnLeave, as focus does.</summary>
@@ -76,12 +76,13 @@ Public Class ProgramDriver
         GetType(Control).GetMethod(strMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>The shown form of type T of this thread; a failed test's program may still stand on another.</summary>
     Public Shared Function Shown(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+        Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible And Not f.InvokeRequired)
     End Function
 
     Public Shared Function MessageForm() As Form
-        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And f.GetType.Name = "MessageBoxForm")
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And Not f.InvokeRequired And f.GetType.Name = "MessageBoxForm")
     End Function
 
     ''' <summary>Presses a key on a form as its KeyDown sees it.</summary>
@@ -139,6 +140,9 @@ Public Class ProgramDriver
                                  tmr.Stop()
                              End Sub)
         th.IsBackground = True
+        ' Forms left by earlier runs are finalized now, not while this run draws: GDI+ here is not thread-safe.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         th.Start()
         Do While th.IsAlive And mFailure Is Nothing
             th.Join(100)
@@ -151,6 +155,7 @@ Public Class ProgramDriver
 
     ''' <summary>Starts the program as its start does, with new shared objects, and plays the script.</summary>
     Public Sub RunProgram(Optional ByVal intSeconds As Integer = 60)
+        gFrmMs_Get = Nothing : gFrm集計明細 = Nothing : gFrmプリント範囲 = Nothing : gFrm分析表示 = Nothing
         RunThread(Sub()
                       gobjCommDB = New clsCommDB
                       gobjTenpo = New clsMaster : gobjDbnri = New clsMaster : gobjBunri = New clsMaster

@@ -8,6 +8,9 @@ pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 dotnet build tests/MT2501.Tests.vbproj -nologo -v q
 cd tests/bin/Debug/net48
+# Mono finalizes the forms of a finished program run on its finalizer thread, where a form's Dispose
+# can throw; that must not end the test run.
+grep -q legacyUnhandled xunit.console.exe.config || sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1" />#' xunit.console.exe.config
 set +e
 MONO_IOMAP=all xvfb-run -a mono xunit.console.exe MT2501.Tests.dll -noappdomain -parallel none | tee /tmp/mt2501-tests.log
 rc=${PIPESTATUS[0]}
