@@ -13,9 +13,16 @@ if [ ! -f "$DATA/PG_VERSION" ]; then
   [ "$(id -u)" = 0 ] && chown postgres "$DATA"
   as_pg "$BIN/initdb" -D "$DATA" -U mt2501 --auth=trust -E UTF8 --locale=C.UTF-8 >/dev/null
 fi
-if ! as_pg "$BIN/pg_ctl" -D "$DATA" status >/dev/null 2>&1; then
-  as_pg "$BIN/pg_ctl" -D "$DATA" -o "-p $PORT -k /tmp -c listen_addresses=127.0.0.1" -l "$DATA/server.log" -w start >/dev/null
-fi
+# A server of this cluster that is still ending, or lock files that an ended one left, must not be
+# taken for a running server: wait until it answers, or start it once no server of the cluster is left.
+for i in $(seq 30); do
+  "$BIN/pg_isready" -q -h 127.0.0.1 -p "$PORT" && break
+  if ! pgrep -f "postgres -D $DATA " >/dev/null; then
+    rm -f "$DATA/postmaster.pid" "/tmp/.s.PGSQL.$PORT.lock"
+    as_pg "$BIN/pg_ctl" -D "$DATA" -o "-p $PORT -k /tmp -c listen_addresses=127.0.0.1" -l "$DATA/server.log" -w start >/dev/null
+  fi
+  sleep 1
+done
 psql="psql -X -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -p $PORT -U mt2501"
 $psql -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = 'mt2501'" | grep -q 1 || $psql -d postgres -c "CREATE DATABASE mt2501"
 for f in "$here/schema.sql" "$@"; do

@@ -4,8 +4,11 @@ set -euo pipefail
 cd "$(dirname "$0")/.."
 bash db/start.sh tests/data.sql
 # The printer is CUPS's PDF printer (Debian's printer-driver-cups-pdf), which writes to $HOME/PDF.
-pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
-for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done
+for i in $(seq 20); do
+  [ "$(LC_ALL=C lpstat -r 2>/dev/null)" = "scheduler is running" ] && break
+  pgrep -x cupsd >/dev/null || /usr/sbin/cupsd || true
+  sleep 0.5
+done
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 dotnet build tests/MT2501.Tests.vbproj -nologo -v q
 cd tests/bin/Debug/net48
