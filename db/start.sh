@@ -20,8 +20,9 @@ for i in $(seq 30); do
   if ! pgrep -f "postgres -D $DATA " >/dev/null; then
     rm -f "$DATA/postmaster.pid" "/tmp/.s.PGSQL.$PORT.lock"
     as_pg "$BIN/pg_ctl" -D "$DATA" -o "-p $PORT -k /tmp -c listen_addresses=127.0.0.1" -l "$DATA/server.log" -w start >/dev/null
+  else
+    sleep 1
   fi
-  sleep 1
 done
 psql="psql -X -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -p $PORT -U mt2501"
 $psql -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = 'mt2501'" | grep -q 1 || $psql -d postgres -c "CREATE DATABASE mt2501"

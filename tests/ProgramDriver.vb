@@ -135,7 +135,7 @@ Public Class ProgramDriver
                                  Try
                                      body()
                                  Catch ex As Exception
-                                     If mFailure Is Nothing Then mFailure = ex
+                                     Fail(ex)
                                  End Try
                                  tmr.Stop()
                              End Sub)
