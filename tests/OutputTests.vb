@@ -94,7 +94,10 @@ Public Class OutputTests
             strNew = If(Directory.Exists(strPdfDir), Directory.GetFiles(strPdfDir).Except(lstOld).ToArray, {})
         Loop
         Threading.Thread.Sleep(1000)
-        Assert.Contains("ぶどう", PdfText(strNew.Single))
+        ' The landscape page reaches the paper whole: the last column and a row's right-hand values.
+        Dim strText As String = PdfText(strNew.Single)
+        Assert.Contains("在庫金額", strText)
+        Assert.Matches("ぶどう.* 33\.33% +500 ", strText)
     End Sub
 
     <Fact>
