@@ -26,12 +26,17 @@ Public Class mFrmRptPrint
                 Using img As Image = Image.FromFile(IO.Path.GetFullPath(strFile)), pd As New Drawing.Printing.PrintDocument
                     pd.PrinterSettings.PrinterName = fncPrinter()
                     pd.DefaultPageSettings.Landscape = img.Width > img.Height
-                    AddHandler pd.PrintPage, Sub(s, ee) ee.Graphics.DrawImage(img, ee.MarginBounds.Location.X, ee.MarginBounds.Location.Y,
-                                                                              ee.MarginBounds.Width, CSng(ee.MarginBounds.Width * img.Height / img.Width))
+                    AddHandler pd.PrintPage, Sub(s, ee)
+                                                 ' The whole image inside the margins, at the scale that fits it both ways.
+                                                 Dim sngFit As Single = Math.Min(ee.MarginBounds.Width / img.Width, ee.MarginBounds.Height / img.Height)
+                                                 ee.Graphics.DrawImage(img, ee.MarginBounds.X, ee.MarginBounds.Y, img.Width * sngFit, img.Height * sngFit)
+                                             End Sub
                     pd.Print()
                 End Using
             End If
-            Me.Close()
+            ' Ends the dialog through DialogResult: Mono drops Close while another modal form, here the
+            ' analysis display, is still the active window, as it is until the window manager activates this one.
+            Me.DialogResult = DialogResult.OK
             Exit Sub
         End If
         Dim rpt As New RptMT2501_Out
@@ -41,10 +46,10 @@ Public Class mFrmRptPrint
                 Viewer.Document = rpt.Document
             Case 2
                 rpt.Document.Print(fncPrinter())
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
             Case 3
                 rpt.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
         End Select
     End Sub
 End Class

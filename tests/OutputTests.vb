@@ -136,11 +136,11 @@ Public Class OutputTests
     End Sub
 
     <Fact>
-    Public Sub ScreenPrint_SendsTheScreenImageToThePrintForm()
+    Public Sub ScreenPrint_WithNoScreenImage_ClosesThePrintFormAndReturnsToTheDisplay()
         Dim drv As ProgramDriver = fncDriver(Keys.F12, False)
-        drv.WaitFor(Function() ProgramDriver.Shown(Of mFrmRptPrint)() Is Nothing)
         drv.OnForm(Of FrmMT2501_分析表示)(Sub(frm)
                                          Assert.Equal(4, gintPrintType)
+                                         Assert.Null(ProgramDriver.Shown(Of mFrmRptPrint)())
                                          Assert.Equal("画面プリント終了しました。", frm.CntFP1.mcntFPstrMsg)
                                      End Sub)
         EndProgram(drv)

@@ -16,7 +16,9 @@ cd tests/bin/Debug/net48
 # can throw; that must not end the test run.
 grep -q legacyUnhandled xunit.console.exe.config || sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1" />#' xunit.console.exe.config
 set +e
-MONO_IOMAP=all xvfb-run -a mono xunit.console.exe MT2501.Tests.dll -noappdomain -parallel none | tee /tmp/mt2501-tests.log
+# The display has a window manager, as a user's has: forms are then activated by it, not at once.
+# Mono's X input method can crash SendKeys (F12 プリント), so it is turned off, as in the start command.
+MONO_IOMAP=all MONO_WINFORMS_XIM_STYLE=disabled xvfb-run -a bash -c 'openbox >/dev/null 2>&1 & sleep 1; exec mono xunit.console.exe MT2501.Tests.dll -noappdomain -parallel none' | tee /tmp/mt2501-tests.log
 rc=${PIPESTATUS[0]}
 set -e
 summary=$(grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*, Skipped: [0-9]*' /tmp/mt2501-tests.log | tail -1)
