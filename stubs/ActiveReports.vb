@@ -293,15 +293,12 @@ Namespace DataDynamics.ActiveReports.Document
             Dim intPage As Integer = 0
             Using pd As New Drawing.Printing.PrintDocument
                 pd.PrinterSettings.PrinterName = strPrinter
-                pd.DefaultPageSettings.Landscape = PageWidth > PageHeight
+                ' The paper is the report's page, landscape by its own size: Mono hands a Landscape page to CUPS
+                ' as upright paper to be turned, and CUPS turned the first page only.
+                pd.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize("Report", CInt(PageWidth * 100), CInt(PageHeight * 100))
                 AddHandler pd.PrintPage, Sub(s, e)
-                                             ' Mono's print Graphics places text in points whatever its page unit, so the page
-                                             ' is drawn in points, shrunk where the paper is smaller. PageBounds stays upright
-                                             ' here on a landscape page, so long side is matched with long side.
-                                             Dim sz As Size = e.PageBounds.Size
-                                             Dim sngFit As Single = Math.Min(1, Math.Min(Math.Max(sz.Width, sz.Height) / (Math.Max(PageWidth, PageHeight) * 100),
-                                                                                         Math.Min(sz.Width, sz.Height) / (Math.Min(PageWidth, PageHeight) * 100)))
-                                             DrawPage(e.Graphics, intPage, GraphicsUnit.Point, 72 * sngFit, sngFit)
+                                             ' Mono's print Graphics places text in points whatever its page unit.
+                                             DrawPage(e.Graphics, intPage, GraphicsUnit.Point, 72, 1)
                                              intPage += 1
                                              e.HasMorePages = intPage < Pages.Count
                                          End Sub

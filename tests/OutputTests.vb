@@ -81,23 +81,33 @@ Public Class OutputTests
     End Sub
 
     <Fact>
-    Public Sub Print_ReachesThePrinter()
-        Dim strPdfDir As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
-        Dim lstOld As String() = If(Directory.Exists(strPdfDir), Directory.GetFiles(strPdfDir), {})
-        Dim drv As ProgramDriver = fncDriver(Keys.F6)
-        drv.OnForm(Of FrmMT2501_分析表示)(Sub(frm) Assert.Equal("印刷が終了しました。", frm.CntFP1.mcntFPstrMsg))
-        EndProgram(drv)
-        Dim dtmEnd As Date = Now.AddSeconds(30)
-        Dim strNew As String() = {}
-        Do While strNew.Length = 0 And Now < dtmEnd
-            Threading.Thread.Sleep(500)
-            strNew = If(Directory.Exists(strPdfDir), Directory.GetFiles(strPdfDir).Except(lstOld).ToArray, {})
-        Loop
-        Threading.Thread.Sleep(1000)
-        ' The landscape page reaches the paper whole: the last column and a row's right-hand values.
-        Dim strText As String = PdfText(strNew.Single)
-        Assert.Contains("在庫金額", strText)
-        Assert.Matches("ぶどう.* 33\.33% +500 ", strText)
+    Public Sub Print_ReachesThePrinter_EveryPageWhole()
+        ' 60 more products, each selling 100 for 10,000 at cost 5,000, fill zones 1 and 6 past one page.
+        Exec("INSERT INTO syohn (kaisya, tenpo, cd, nm, ukin) SELECT 1, 1, 3000 + g, '追加' || g, 100 FROM generate_series(1, 60) g;" &
+             "INSERT INTO urtzm (kaisya, tenpo, hiduke, syohn, kosu, dkei, urkei) SELECT 1, 1, 20260610, 3000 + g, 100, 5000, 10000 FROM generate_series(1, 60) g")
+        Try
+            Dim strPdfDir As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+            Dim lstOld As String() = If(Directory.Exists(strPdfDir), Directory.GetFiles(strPdfDir), {})
+            Dim drv As ProgramDriver = fncDriver(Keys.F6)
+            drv.OnForm(Of FrmMT2501_分析表示)(Sub(frm) Assert.Equal("印刷が終了しました。", frm.CntFP1.mcntFPstrMsg))
+            EndProgram(drv)
+            Dim dtmEnd As Date = Now.AddSeconds(30)
+            Dim strNew As String() = {}
+            Do While strNew.Length = 0 And Now < dtmEnd
+                Threading.Thread.Sleep(500)
+                strNew = If(Directory.Exists(strPdfDir), Directory.GetFiles(strPdfDir).Except(lstOld).ToArray, {})
+            Loop
+            Threading.Thread.Sleep(1000)
+            Dim strPages As String() = PdfText(strNew.Single).Split(ControlChars.FormFeed).Where(Function(p) p.Trim <> "").ToArray
+            Assert.True(strPages.Length > 1)
+            ' Every landscape page reaches the paper whole: the last column and a row's right-hand values.
+            For Each strPage As String In strPages
+                Assert.Contains("在庫金額", strPage)
+                Assert.Matches(" 50\.00% +5,000 ", strPage)
+            Next
+        Finally
+            Exec("DELETE FROM urtzm WHERE syohn > 3000; DELETE FROM syohn WHERE cd > 3000")
+        End Try
     End Sub
 
     <Fact>
