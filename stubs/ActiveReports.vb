@@ -229,7 +229,7 @@ Namespace DataDynamics.ActiveReports
                     bmp.SetResolution(96, 96)
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.Clear(Color.White)
-                        doc.DrawPage(g, ii, GraphicsUnit.Pixel, 96, 1)
+                        doc.DrawPage(g, ii, GraphicsUnit.Pixel, 96)
                     End Using
                     Me.Controls.Add(New PictureBox With {.Name = "pic" & (ii + 1), .Image = bmp, .Size = bmp.Size, .Location = New Point(10, 10 + ii * (bmp.Height + 10))})
                 Next
@@ -262,10 +262,10 @@ Namespace DataDynamics.ActiveReports.Document
         End Function
 
         ''' <summary>
-        ''' Draws page intPage on g at sngScale units an inch of unit, fonts times sngFont. Text is drawn
+        ''' Draws page intPage on g at sngScale units an inch of unit. Text is drawn
         ''' at a point: Mono's printing keeps only the first string drawn in a rectangle.
         ''' </summary>
-        Public Sub DrawPage(ByVal g As Graphics, ByVal intPage As Integer, ByVal unit As GraphicsUnit, ByVal sngScale As Single, ByVal sngFont As Single)
+        Public Sub DrawPage(ByVal g As Graphics, ByVal intPage As Integer, ByVal unit As GraphicsUnit, ByVal sngScale As Single)
             g.PageUnit = unit
             g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
             For Each itm As Item In Pages(intPage)
@@ -278,7 +278,7 @@ Namespace DataDynamics.ActiveReports.Document
                     Case "L"
                         g.DrawLine(Pens.Black, rc.Left, rc.Top, rc.Right, rc.Top)
                     Case Else
-                        Using fnt As New Font("IPAGothic", itm.FontSize * sngFont, GraphicsUnit.Point)
+                        Using fnt As New Font("IPAGothic", itm.FontSize, GraphicsUnit.Point)
                             Dim str As String = ItemText(itm, intPage)
                             Dim sngW As Single = g.MeasureString(str, fnt).Width
                             Dim sngX As Single = If(itm.Align = "Right", rc.Right - sngW, If(itm.Align = "Center", rc.Left + (rc.Width - sngW) / 2, rc.Left))
@@ -298,7 +298,7 @@ Namespace DataDynamics.ActiveReports.Document
                 pd.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize("Report", CInt(PageWidth * 100), CInt(PageHeight * 100))
                 AddHandler pd.PrintPage, Sub(s, e)
                                              ' Mono's print Graphics places text in points whatever its page unit.
-                                             DrawPage(e.Graphics, intPage, GraphicsUnit.Point, 72, 1)
+                                             DrawPage(e.Graphics, intPage, GraphicsUnit.Point, 72)
                                              intPage += 1
                                              e.HasMorePages = intPage < Pages.Count
                                          End Sub
