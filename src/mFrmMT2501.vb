@@ -1211,12 +1211,14 @@ Partial Public Class mFrmMT2501
                 rowFind.Item("A_KIN") = AK
                 ' Margin is sales value minus sales cost, summed per product across every sales
                 ' row merged so far. The rate is set only when both margin and sales are positive,
-                ' so a loss line keeps its earlier rate (0 by default) and lands in class 0 for
-                ' the margin-rate ranking. Example: sales 1000 and cost 700 give A_KIN 300 and
-                ' A_RITU 30.
+                ' else it is 0, so a loss line lands in class 0 for the margin-rate ranking even
+                ' when an earlier row gave it a rate. Example: sales 1000 and cost 700 give A_KIN
+                ' 300 and A_RITU 30.
                 If AK > 0 And U_UR > 0 Then
                     AB = (AK / U_UR) * 100
                     rowFind.Item("A_RITU") = AB
+                Else
+                    rowFind.Item("A_RITU") = 0
                 End If
 
             Case 3'在庫

@@ -1,4 +1,4 @@
-''' <summary>F12 実行 and F9 再分析 through the range form's keys, on tests/data.sql.</summary>
+''' <summary>F12 実行 and F9 再分析 through the range form's keys, on tests/data.sql, and the merge of fetched rows.</summary>
 Public Class RunTests
     Private Shared Function Zones(ByVal frm As FrmMT2501_分析表示) As String
         Return String.Join(",", Enumerable.Range(1, 16).Select(Function(i) frm.Controls("btn" & Format(i, "00")).Text))
@@ -54,5 +54,24 @@ Public Class RunTests
         Finally
             Exec("UPDATE urtzm SET kosu = kosu - 1000 WHERE syohn = 1006")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Merge_ZeroesTheMarginRateWhenLaterSalesTurnTheMarginNegative()
+        Dim frm As New mFrmMT2501
+        Dim CallPrivate = Sub(strMethod As String, args As Object()) GetType(mFrmMT2501).GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, args)
+        gdtbMain = New DataTable
+        CallPrivate("subMainDataTable_Set", {})
+        Dim dtb As New DataTable
+        For Each strCol In {"GSYOHN", "SYOHN_KOSU", "SYOHN_DKEI", "SYOHN_UKEI", "URIALL_KOSU", "URIALL_DKEI", "URIALL_URKEI"}
+            dtb.Columns.Add(strCol, GetType(Long))
+        Next
+        dtb.Columns.Add("SYOHN_NAME")
+        ' A master row, then sales of 1000 at cost 700 (margin 300) and 500 at cost 900 (margin -100 in all).
+        CallPrivate("subRowData_Syori", {0, dtb.Rows.Add(1001, 10, 50, 35, 0, 0, 0, "りんご")})
+        CallPrivate("subRowData_Syori", {2, dtb.Rows.Add(1001, 0, 0, 0, 10, 700, 1000)})
+        CallPrivate("subRowData_Syori", {2, dtb.Rows.Add(1001, 0, 0, 0, 5, 900, 500)})
+        Assert.Equal(-100D, CDec(gdtbMain.Rows(0)("A_KIN")))
+        Assert.Equal(0D, CDec(gdtbMain.Rows(0)("A_RITU")))
     End Sub
 End Class
