@@ -1424,6 +1424,9 @@ Partial Public Class mFrmMT2501
                     End If
                     sub条件把握()
                     If Fncデータ取得実行() = False Then
+                        ' A cancelled fetch leaves part of the rows, so F9 is off until a run ends.
+                        .Fkey(9) = False
+                        .subFkey_Function()
                         Exit Sub
                     End If
 
