@@ -838,6 +838,7 @@ Public Class FrmMT2501_分析表示
         Dim intMax As Integer
         Dim intI As Integer
         Dim strCsvData As String
+        Dim strName As String
         Dim dr商品 As System.Data.DataRow
 
         intMax = gdtbMain.Rows.Count
@@ -870,7 +871,10 @@ Public Class FrmMT2501_分析表示
                     strCsvData = strCsvData & FncRANK_Nmae(2, CType(dr商品.Item("Y_RANKU"), Integer)) & ","
 
                     strCsvData = strCsvData & Format(CType(dr商品.Item("JAN"), Long), "#0") & ","
-                    strCsvData = strCsvData & CType(dr商品.Item("NAME"), String) & ","
+                    ' A name holding a comma or a quote is quoted, so that it stays one field.
+                    strName = CType(dr商品.Item("NAME"), String)
+                    If strName.IndexOfAny(New Char() {","c, """"c}) >= 0 Then strName = """" & strName.Replace("""", """""") & """"
+                    strCsvData = strCsvData & strName & ","
 
                     strCsvData = strCsvData & Format(CType(dr商品.Item("UKIN"), Integer), "#0") & ","
                     strCsvData = strCsvData & Format(CType(dr商品.Item("S_KOSU"), Integer), "#0") & ","
