@@ -227,6 +227,7 @@ Public Class FrmMT2501_分析表示
                     ' print, 3 PDF, 4 screen print.
                     gintPrintType = 1
                     FrmRptPrint.ShowDialog()
+                    FrmRptPrint.Dispose()
                     FrmRptPrint = Nothing
                 End If
 
@@ -244,6 +245,7 @@ Public Class FrmMT2501_分析表示
 
                     gintPrintType = 2
                     FrmRptPrint.ShowDialog()
+                    FrmRptPrint.Dispose()
                     FrmRptPrint = Nothing
                     With gobjCommDB
                         If .FncGET_MSG(25, 25) Then
@@ -274,6 +276,7 @@ Public Class FrmMT2501_分析表示
                     If strFileName = 0 Then
                         gintPrintType = 3
                         FrmRptPrint.ShowDialog()
+                        FrmRptPrint.Dispose()
                         FrmRptPrint = Nothing
                     End If
                 Else
@@ -309,6 +312,7 @@ Public Class FrmMT2501_分析表示
                 ' was saved.
                 gintPrintType = 4
                 FrmRptPrint.ShowDialog()
+                FrmRptPrint.Dispose()
                 FrmRptPrint = Nothing
 
                 CntFP1.mcntFPstrMsg = "画面プリント終了しました。"
@@ -656,6 +660,7 @@ Public Class FrmMT2501_分析表示
             .ShowDialog()
         End With
 
+        objFrm画像Demo.Dispose()
         objFrm画像Demo = Nothing
     End Sub
 #End Region

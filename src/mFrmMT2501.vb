@@ -1386,6 +1386,7 @@ Partial Public Class mFrmMT2501
 
                     Frm2.ShowDialog()
 
+                    Frm2.Dispose()
                     Frm2 = Nothing
 
                     .CntFP.cntsubFP_Disp(1)
