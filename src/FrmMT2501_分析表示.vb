@@ -186,7 +186,7 @@ Public Class FrmMT2501_分析表示
         txtYB.Text = Format(gintRank_B, "#0")
 
         ' 各ブロック区分に該当する件数
-        Call subZone_Cunt_Disp()
+        Call subZone_Count_Disp()
 
         Me.Refresh()
     End Sub
@@ -268,12 +268,11 @@ Public Class FrmMT2501_分析表示
                     ' メッセージの表示
                     CntFP1.cntsubFP_Disp(5)
 
-                    Dim strFileName As Integer
-                    strFileName = subPDFFile_Out()
-                    ' The variable holds the dialog status rather than a file name. The report
-                    ' opens only on status 0; cancel, a missing file and other errors have already
-                    ' shown their message.
-                    If strFileName = 0 Then
+                    Dim intStatus As Integer
+                    intStatus = subPDFFile_Out()
+                    ' The report opens only on status 0; cancel, a missing file and other errors
+                    ' have already shown their message.
+                    If intStatus = 0 Then
                         gintPrintType = 3
                         FrmRptPrint.ShowDialog()
                         FrmRptPrint.Dispose()
@@ -322,7 +321,7 @@ Public Class FrmMT2501_分析表示
             Case 4  ' 画像作成
                 ' The sort must run before Sub画像作成. That method and Sub画像作成_Go read gdtbMain by
                 ' row index and rely on the rows with both ranks 0 being at the end.
-                Call submdtbMan_Sort()
+                Call subdtbMain_Sort()
                 Call Sub画像作成()
 
         End Select
@@ -348,7 +347,7 @@ Public Class FrmMT2501_分析表示
             ｂｏｏｌ = False
         Else
             ' ソート
-            Call submdtbMan_Sort()
+            Call subdtbMain_Sort()
         End If
 
         Return ｂｏｏｌ
@@ -356,7 +355,7 @@ Public Class FrmMT2501_分析表示
 #End Region
 
 #Region "subメインーソート"
-    Private Sub submdtbMan_Sort()
+    Private Sub subdtbMain_Sort()
         Dim dtbTemp As DataTable
 
         Dim strTmp1 As String
@@ -437,9 +436,9 @@ Public Class FrmMT2501_分析表示
     End Sub
 #End Region
 
-#Region "subｚｏｎｅ_Cunt_Disp各ブロック区分に該当する件数を表示する。"
+#Region "subｚｏｎｅ_Count_Disp各ブロック区分に該当する件数を表示する。"
 
-    Private Sub suBZone_Cunt_Disp()
+    Private Sub subZone_Count_Disp()
         ' 各ブロック区分に該当する件数
         For i = 1 To 16
             BtnZone(i).Text = Format(gintZone_Count(i), "#####0")
@@ -872,8 +871,8 @@ Public Class FrmMT2501_分析表示
 
                     ' These 13 fields must stay in the same order and count as the 13 header names
                     ' written in fncCSV_Write_Title. Both lines end with a trailing comma.
-                    strCsvData = strCsvData & FncRANK_Nmae(1, CType(dr商品.Item("T_RANKU"), Integer)) & ","
-                    strCsvData = strCsvData & FncRANK_Nmae(2, CType(dr商品.Item("Y_RANKU"), Integer)) & ","
+                    strCsvData = strCsvData & FncRANK_Name(1, CType(dr商品.Item("T_RANKU"), Integer)) & ","
+                    strCsvData = strCsvData & FncRANK_Name(2, CType(dr商品.Item("Y_RANKU"), Integer)) & ","
 
                     strCsvData = strCsvData & Format(CType(dr商品.Item("JAN"), Long), "#0") & ","
                     ' A name holding a comma or a quote is quoted, so that it stays one field.
@@ -917,7 +916,7 @@ Public Class FrmMT2501_分析表示
     ''' (vertical) gives upper case and any other type gives lower case. Any other rank gives an
     ''' empty string.
     ''' </summary>
-    Private Function FncRANK_Nmae(ByVal intType As Integer, ByVal intRanku As Integer) As String
+    Private Function FncRANK_Name(ByVal intType As Integer, ByVal intRanku As Integer) As String
         Dim strRanku As String = ""
 
         If intType = 1 Then

@@ -27,7 +27,7 @@ Public Class RptMT2501_Out
     ''' This is read once, when the report object is built. Rows added to or removed from gdtbMain
     ''' afterwards are not seen, and FetchData reads exactly this many rows.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count
     Dim mintMaxPage As Integer
     Dim mintPage As Integer
     Dim mbln1LinePrint As Boolean
@@ -267,7 +267,7 @@ Public Class RptMT2501_Out
         Call sub検索条件設定処理()
         ' The progress maximum is the full row count, including rows later hidden by the zone
         ' filter.
-        gFrm分析表示.CntFP1.mcntFPintPbar(0) = mintDitailMax
+        gFrm分析表示.CntFP1.mcntFPintPbar(0) = mintDetailMax
         Me.Fields.Add("PGMID")
         Me.Fields.Add("VER")
         Me.Fields.Add("SEQ")
@@ -307,7 +307,7 @@ Public Class RptMT2501_Out
     Private Sub RptMT2501_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
         ' EOF is reported once mintI passes the last index. With an empty table this happens on
         ' the first call, and no detail rows print.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -319,8 +319,8 @@ Public Class RptMT2501_Out
         If gblnZone_Flag(Row_M("ZONE")) = True Then
 
             ' Rank codes 3 to 0 print as letters, and any other code prints blank.
-            Me.Fields("T_RANK").Value = Me.FncRANK_Nmae(1, CInt(Row_M("T_RANKU")))
-            Me.Fields("Y_RANK").Value = Me.FncRANK_Nmae(2, CInt(Row_M("Y_RANKU")))
+            Me.Fields("T_RANK").Value = Me.FncRANK_Name(1, CInt(Row_M("T_RANKU")))
+            Me.Fields("Y_RANK").Value = Me.FncRANK_Name(2, CInt(Row_M("Y_RANKU")))
             Me.Fields("ZONE").Value = CInt(Row_M("ZONE"))
             ' CLng is used because a 13-digit code such as 4901234567894 is larger than Int32's
             ' 2,147,483,647. "#0" prints it with no separators.
@@ -350,7 +350,7 @@ Public Class RptMT2501_Out
         End If
 
         ' The index is advanced before progress is reported, so the bar shows rows consumed: 1
-        ' after the first row, mintDitailMax at the end.
+        ' after the first row, mintDetailMax at the end.
         mintI = mintI + 1
         gFrm分析表示.CntFP1.mcntFPintPbar(1) = mintI
         gFrm分析表示.CntFP1.cntsubFP_Disp(6)
@@ -363,7 +363,7 @@ Public Class RptMT2501_Out
     ''' Maps a rank code to a letter. Type 1 gives upper case and any other type gives lower case,
     ''' so the two ranks can be told apart: 3→A/a, 2→B/b, 1→C/c, 0→Z/z. Any other code returns "".
     ''' </summary>
-    Private Function FncRANK_Nmae(ByVal intType As Integer, ByVal intRanku As Integer) As String
+    Private Function FncRANK_Name(ByVal intType As Integer, ByVal intRanku As Integer) As String
         Dim stRANK As String = ""
         If intType = 1 Then
             ' 縦ランク名称設定
@@ -432,7 +432,7 @@ Public Class RptMT2501_Out
         ' form.
         stQUERY_ORDER = " POSY "
 
-        Call subdtbTilet_New_Set(dtbTitle_New)
+        Call subdtbTitle_New_Set(dtbTitle_New)
 
         ' intMAX ends as the index of the last filter row added, so -1 means no filter was
         ' recorded.
@@ -559,7 +559,7 @@ Public Class RptMT2501_Out
     ''' Builds the schema for filter rows: item name, vertical position, From and To text, and a
     ''' flag for whether a To value is shown.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String))

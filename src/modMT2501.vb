@@ -56,7 +56,7 @@ Public Module modMT2501
     End Structure
 
     Public Structure udtCommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     Public Structure udtItemData
