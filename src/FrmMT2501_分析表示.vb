@@ -280,9 +280,7 @@ Public Class FrmMT2501_分析表示
                     End If
                 Else
                     ' メッセージを出力する
-                    With gobjCommDB
-                        CntFP1.mcntFPstrMsg = ""
-                    End With
+                    CntFP1.mcntFPstrMsg = ""
                     ' メッセージの表示
                     CntFP1.cntsubFP_Disp(5)
                 End If
@@ -666,7 +664,6 @@ Public Class FrmMT2501_分析表示
 
 #Region "subｃｓｖ_Write処理"
     Private Sub subＣＳＶ書出処理()
-        Dim strCSVFileName As String
         Dim intStatus As Integer
         With gobjCommDB
 
@@ -698,7 +695,6 @@ Public Class FrmMT2501_分析表示
 
         ' ダイアログの表示
         gobjCommDB.pfcCSV_Write_Main()
-        strCSVFileName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         If intStatus = 0 Then
@@ -787,7 +783,7 @@ Public Class FrmMT2501_分析表示
         Else
             With gobjCommDB
                 If .FncGET_MSG(20, 20) Then
-                    MsgBox((.mstrMsg_1), MsgBoxStyle.OkOnly)
+                    MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
 
                 End If
 
@@ -829,7 +825,7 @@ Public Class FrmMT2501_分析表示
         Else
             With gobjCommDB
                 If .FncGET_MSG(20, 20) Then
-                    MsgBox((.mstrMsg_1), MsgBoxStyle.OkOnly)
+                    MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
                 End If
             End With
             Return False
@@ -894,7 +890,7 @@ Public Class FrmMT2501_分析表示
                     Else
                         With gobjCommDB
                             If .FncGET_MSG(20, 20) Then
-                                MsgBox((.mstrMsg_1), MsgBoxStyle.OkOnly)
+                                MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
 
                             End If
 
@@ -953,7 +949,6 @@ Public Class FrmMT2501_分析表示
     ''' gstrIniPDF_PATH, and the last-used PDF path is not remembered.
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
-        Dim strPDFFileName As String
         Dim intStatus As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -966,7 +961,6 @@ Public Class FrmMT2501_分析表示
 
         ' ダイアログの表示
         gobjCommDB.pfcCSV_Write_Main()
-        strPDFFileName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         If intStatus = 0 Then

@@ -274,16 +274,12 @@ Partial Public Class mFrmMT2501
 
             ' After each assignment both forms refer to the same array, so changes made in the
             ' range form are seen here.
-            ReDim .gudtCommandData(gudtCommandData.Length)
             .gudtCommandData = gudtCommandData
 
-            ReDim .gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
             .gudtチェックボックス項目Data = gudtチェックボックス項目Data
 
-            ReDim .gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
             .gudtラジオボックス項目Data = gudtラジオボックス項目Data
 
-            ReDim .gudt項目Data(gudt項目Data.Length)
             .gudt項目Data = gudt項目Data
 
             ' The window title is the program ID plus the title with full- and half-width spaces
@@ -296,11 +292,11 @@ Partial Public Class mFrmMT2501
             .CntHP.mcntHP_NAME(0) = gHeaderTitle
             .CntHP.mcntHP_NAME(1) = gstrName
             .CntHP.mcntHP_NAME(2) = gstrVER
-            .CntHP.mcntHP_NAME(3) = ("店舗番号:")
+            .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
-            .CntHP.mcntHP_NAME(5) = ("端末番号:")
+            .CntHP.mcntHP_NAME(5) = "端末番号:"
             .CntHP.mcntHP_NAME(6) = Format(gintIni端末, "####0")
-            .CntHP.mcntHP_NAME(7) = ("担当者:")
+            .CntHP.mcntHP_NAME(7) = "担当者:"
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "####0")
 
             ' The printer name from the definition file goes to header slot 11 only when it is
@@ -808,10 +804,8 @@ Partial Public Class mFrmMT2501
     Private Sub subＣｏｍｍａｎｄ項目定義変換処理(ByVal strData As String())
 
         Dim ii As Integer
-        Dim Jj As Integer
-        Jj = 0
 
-        For ii = Jj To strData.GetUpperBound(0)
+        For ii = 0 To strData.GetUpperBound(0)
             Select Case ii
                 Case 0
                     gudtCommandData(1).mstrCommand = strData(0)
@@ -1092,7 +1086,6 @@ Partial Public Class mFrmMT2501
     'ZONE, T_Rank, Y_Rank
     Private Sub subdtbData_To_dtbMain_Syori(ByVal Type As Integer)
         'type 0:商品マスタ  1:仕入データ 2:売上データ 3:在庫データ
-        Dim dRow As DataRow   '行
         Dim ii As Integer
         Dim Max As Integer
 
@@ -1365,7 +1358,6 @@ Partial Public Class mFrmMT2501
     End Sub
 
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
-        Dim Frm As New mFrmRptPrint()
         Dim rtn As DialogResult
         '選択された印刷範囲ファイル名を表示
         With gFrmプリント範囲
@@ -2393,9 +2385,6 @@ Partial Public Class mFrmMT2501
 
         Dim noB As Integer
         Dim noS As Integer
-        Dim strW As String = ""
-        Dim B_Jan As Boolean
-        Dim B_Date As Boolean
 
         Fncデータ取得実行 = True
 
@@ -2666,8 +2655,6 @@ Partial Public Class mFrmMT2501
             ' Every count added earlier is replaced here by the number of distinct products. The
             ' caller stops when it is 0.
             mdecRec_Cnt = gdtbMain.Rows.Count
-
-            Dim intNo As Integer
 
             ' Nothing matched: message 15 is shown, focus returns to the first editable field and
             ' the progress bar is reset.
