@@ -168,7 +168,7 @@ Partial Public Class mFrmMT2501
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
 
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
