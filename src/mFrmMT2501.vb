@@ -660,10 +660,8 @@ Partial Public Class mFrmMT2501
     ''' Needs at least 39 fields (0-38); a shorter string throws IndexOutOfRangeException. Flags are
     ''' '0' or '1', which CBool turns into False and True.
     ''' </summary>
-    Private Sub subチェックボックス定義変換処理(ByVal strData As String(), ByVal intI As Integer)
+    Private Sub subチェックボックス定義変換処理(ByVal strData As String(), ByVal ii As Integer)
 
-        Dim ii As Integer
-        ii = intI
         gudtチェックボックス項目Data(ii).mintFlag = CInt(strData(1))
         gudtチェックボックス項目Data(ii).mstrGbxNm = strData(2)
         gudtチェックボックス項目Data(ii).mintLocationX = CInt(strData(3))
@@ -709,10 +707,8 @@ Partial Public Class mFrmMT2501
     ''' <summary>
     ''' Same 39-field layout as the checkbox strings.
     ''' </summary>
-    Private Sub subラジオボックス定義変換処理(ByVal strData As String(), ByVal intI As Integer)
+    Private Sub subラジオボックス定義変換処理(ByVal strData As String(), ByVal ii As Integer)
 
-        Dim ii As Integer
-        ii = intI
         gudtラジオボックス項目Data(ii).mintFlag = CInt(strData(1))
         gudtラジオボックス項目Data(ii).mstrGbxNm = strData(2)
         gudtラジオボックス項目Data(ii).mintLocationX = CInt(strData(3))
@@ -756,10 +752,8 @@ Partial Public Class mFrmMT2501
     ''' <summary>
     ''' Needs at least 19 fields.
     ''' </summary>
-    Private Sub sub各項目定義変換処理(ByVal strData As String(), ByVal intI As Integer)
+    Private Sub sub各項目定義変換処理(ByVal strData As String(), ByVal ii As Integer)
 
-        Dim ii As Integer
-        ii = intI
         gudt項目Data(ii).mstrName = strData(1)
         gudt項目Data(ii).mintFlag = CInt(strData(2))
         gudt項目Data(ii).mintKey = CInt(strData(3))
@@ -782,7 +776,7 @@ Partial Public Class mFrmMT2501
 
         ' Item 16 (product number) keeps its bounds as text, because CLng would fail on its blank
         ' and 'z' bounds.
-        If intI = 16 Then
+        If ii = 16 Then
             gudt項目Data(ii).mstrInitFrom = strData(13)
             gudt項目Data(ii).mstrInitTo = strData(14).Trim
         Else
@@ -829,10 +823,7 @@ Partial Public Class mFrmMT2501
     ''' <summary>
     ''' Needs at least 31 fields.
     ''' </summary>
-    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData As String(), ByVal intI As Integer)
-
-        Dim ii As Integer
-        ii = intI
+    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData As String(), ByVal ii As Integer)
 
         gudt帳票ヘッダー項目Data(ii).mstrHeaderNm1 = strData(1)
         gudt帳票ヘッダー項目Data(ii).mstrHeaderNm2 = strData(2)
