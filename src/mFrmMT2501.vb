@@ -1558,16 +1558,16 @@ Partial Public Class mFrmMT2501
     ''' </summary>
     Private Sub subたてランク処理()
 
-        Dim djk_ As Decimal
-        Dim djk_Line As Decimal
-        Dim Zon_Line1 As Decimal
-        Dim Zon_Line2 As Decimal
+        Dim decTotal As Decimal
+        Dim decLineA As Decimal
+        Dim decValue As Decimal
+        Dim decLineB As Decimal
         Dim span As Decimal
         Dim rank_a As Integer
         Dim rank_b As Integer
         Dim ii As Integer
         Dim Max As Integer
-        Dim s_s As String = ""
+        Dim strSort As String = ""
         Dim dtbSort As DataTable
         Dim dRow As DataRow
 
@@ -1580,32 +1580,32 @@ Partial Public Class mFrmMT2501
         ' Sort order and grand total per vertical measure, in the radio order of the default
         ' labels: sales quantity, sales value, purchase quantity, purchase value, stock quantity,
         ' stock value, margin rate, margin amount. The second sort key only breaks ties. With type
-        ' 0, s_s stays empty and djk_ stays 0, so every positive row gets class 1.
+        ' 0, strSort stays empty and decTotal stays 0, so every positive row gets class 1.
         Select Case gintRbn1_Type
             Case 1
-                s_s = " U_KOSU DESC , U_URKEI DESC　"
-                djk_ = gdecTU_Kosu
+                strSort = " U_KOSU DESC , U_URKEI DESC　"
+                decTotal = gdecTU_Kosu
             Case 2
-                s_s = " U_URKEI DESC , U_KOSU DESC "
-                djk_ = gdecTU_URkei
+                strSort = " U_URKEI DESC , U_KOSU DESC "
+                decTotal = gdecTU_URkei
             Case 3
-                s_s = " S_KOSU DESC , S_UKEI DESC "
-                djk_ = gdecTS_Kosu
+                strSort = " S_KOSU DESC , S_UKEI DESC "
+                decTotal = gdecTS_Kosu
             Case 4
-                s_s = " S_UKEI DESC , S_KOSU DESC "
-                djk_ = gdecTS_Ukei
+                strSort = " S_UKEI DESC , S_KOSU DESC "
+                decTotal = gdecTS_Ukei
             Case 5
-                s_s = " Z_KOSU DESC , Z_UKEI DESC "
-                djk_ = gdecTZ_Kosu
+                strSort = " Z_KOSU DESC , Z_UKEI DESC "
+                decTotal = gdecTZ_Kosu
             Case 6
-                s_s = " Z_UKEI DESC , Z_KOSU DESC "
-                djk_ = gdecTZ_Ukei
+                strSort = " Z_UKEI DESC , Z_KOSU DESC "
+                decTotal = gdecTZ_Ukei
             Case 7
-                s_s = " A_RITU DESC , A_KIN  DESC "
-                djk_ = gdecTA_ritu
+                strSort = " A_RITU DESC , A_KIN  DESC "
+                decTotal = gdecTA_ritu
             Case 8
-                s_s = " A_KIN  DESC　, A_RITU DESC "
-                djk_ = gdecTA_kin
+                strSort = " A_KIN  DESC　, A_RITU DESC "
+                decTotal = gdecTA_kin
 
         End Select
 
@@ -1615,7 +1615,7 @@ Partial Public Class mFrmMT2501
         View = gdtbMain.DefaultView
         dtbSort = gdtbMain.Clone
 
-        View.Sort = s_s  '並び替える列
+        View.Sort = strSort  '並び替える列
 
         For Each drv In View
             'gdtbMain=コピーする元のDataTable
@@ -1628,7 +1628,7 @@ Partial Public Class mFrmMT2501
         gdtbMain.Clear()
         gdtbMain = dtbSort
 
-        Zon_Line1 = 0
+        decValue = 0
         span = 0
 
         Max = gdtbMain.Rows.Count
@@ -1636,41 +1636,41 @@ Partial Public Class mFrmMT2501
             dRow = gdtbMain.Rows(ii)
             Select Case gintRbn1_Type
                 Case 1
-                    Zon_Line1 = dRow.Item("U_KOSU")
+                    decValue = dRow.Item("U_KOSU")
                 Case 2
-                    Zon_Line1 = dRow.Item("U_URKEI")
+                    decValue = dRow.Item("U_URKEI")
 
                 Case 3
-                    Zon_Line1 = dRow.Item("S_KOSU")
+                    decValue = dRow.Item("S_KOSU")
                 Case 4
-                    Zon_Line1 = dRow.Item("S_UKEI")
+                    decValue = dRow.Item("S_UKEI")
                 Case 5
-                    Zon_Line1 = dRow.Item("Z_KOSU")
+                    decValue = dRow.Item("Z_KOSU")
                 Case 6
-                    Zon_Line1 = dRow.Item("Z_UKEI")
+                    decValue = dRow.Item("Z_UKEI")
 
                 Case 7
-                    Zon_Line1 = dRow.Item("A_RITU")
+                    decValue = dRow.Item("A_RITU")
                 Case 8
-                    Zon_Line1 = dRow.Item("A_KIN")
+                    decValue = dRow.Item("A_KIN")
 
             End Select
 
 
             ' Rows whose measure is zero or negative get class 0 and add nothing to span. For the
-            ' summed measures the grand total in djk_ still includes those rows, so negative
+            ' summed measures the grand total in decTotal still includes those rows, so negative
             ' values pull both lines below the sum of the positive rows.
-            If Zon_Line1 <= 0 Then
+            If decValue <= 0 Then
                 dRow.Item("T_RANKU") = 0
             Else
-                ' For gross margin rate the classes go by row count, not by summed rate. djk_ is
+                ' For gross margin rate the classes go by row count, not by summed rate. decTotal is
                 ' the number of rows with a nonzero rate (see subTotal_Get_Syori) and span adds 1
                 ' per row. The A line is taken as 100 - rank_a percent of that count. Example: 10
-                ' rated rows with A 70 and B 90 give djk_Line = 3 and Zon_Line2 = 9. Rows 1-2 then
+                ' rated rows with A 70 and B 90 give decLineA = 3 and decLineB = 9. Rows 1-2 then
                 ' get 3, rows 3-8 get 2 and rows 9-10 get 1.
                 If gintRbn1_Type = 7 Then
-                    djk_Line = (djk_ * (100 - rank_a)) / 100
-                    Zon_Line2 = (djk_ * (rank_b)) / 100
+                    decLineA = (decTotal * (100 - rank_a)) / 100
+                    decLineB = (decTotal * (rank_b)) / 100
                     span = span + 1
                 Else
                     ' For every other measure both lines are percentages of the measure's grand
@@ -1679,18 +1679,18 @@ Partial Public Class mFrmMT2501
                     ' sums are 500, 700, 850, 950 and 1000, which give classes 3, 2, 2, 1, 1. The
                     ' tests are strict less-than on a sum that already includes the current row,
                     ' so a row whose sum lands exactly on a line falls into the lower class.
-                    djk_Line = (djk_ * (rank_a)) / 100
-                    Zon_Line2 = (djk_ * (rank_b)) / 100
-                    span = span + Zon_Line1
+                    decLineA = (decTotal * (rank_a)) / 100
+                    decLineB = (decTotal * (rank_b)) / 100
+                    span = span + decValue
                 End If
 
                 ' Class 3 is A, 2 is B and 1 is C, and 0 means no positive value. The B test runs
                 ' first so that the A test can overwrite it.
                 dRow.Item("T_RANKU") = 1
-                If span < Zon_Line2 Then
+                If span < decLineB Then
                     dRow.Item("T_RANKU") = 2
                 End If
-                If span < djk_Line Then
+                If span < decLineA Then
                     dRow.Item("T_RANKU") = 3
                 End If
             End If
@@ -1699,16 +1699,16 @@ Partial Public Class mFrmMT2501
 
     Private Sub subよこランク処理()
 
-        Dim djk_ As Decimal
-        Dim djk_Line As Decimal
-        Dim Zon_Line1 As Decimal
-        Dim Zon_Line2 As Decimal
+        Dim decTotal As Decimal
+        Dim decLineA As Decimal
+        Dim decValue As Decimal
+        Dim decLineB As Decimal
         Dim span As Decimal
         Dim rank_a As Integer
         Dim rank_b As Integer
         Dim ii As Integer
         Dim Max As Integer
-        Dim s_s As String = ""
+        Dim strSort As String = ""
         Dim dtbSort As DataTable
         Dim dRow As DataRow
 
@@ -1723,35 +1723,35 @@ Partial Public Class mFrmMT2501
         ' T_RANKU values travel with the rows through ImportRow.
         Select Case gintRbn3_Type
             Case 1
-                s_s = " U_KOSU DESC , U_URKEI DESC　"
-                djk_ = gdecTU_Kosu
+                strSort = " U_KOSU DESC , U_URKEI DESC　"
+                decTotal = gdecTU_Kosu
             Case 2
-                s_s = " U_URKEI DESC , U_KOSU DESC "
-                djk_ = gdecTU_URkei
+                strSort = " U_URKEI DESC , U_KOSU DESC "
+                decTotal = gdecTU_URkei
             Case 3
-                s_s = " S_KOSU DESC , S_UKEI DESC "
-                djk_ = gdecTS_Kosu
+                strSort = " S_KOSU DESC , S_UKEI DESC "
+                decTotal = gdecTS_Kosu
             Case 4
-                s_s = " S_UKEI DESC , S_KOSU DESC "
-                djk_ = gdecTS_Ukei
+                strSort = " S_UKEI DESC , S_KOSU DESC "
+                decTotal = gdecTS_Ukei
             Case 5
-                s_s = " Z_KOSU DESC , Z_UKEI DESC "
-                djk_ = gdecTZ_Kosu
+                strSort = " Z_KOSU DESC , Z_UKEI DESC "
+                decTotal = gdecTZ_Kosu
             Case 6
-                s_s = " Z_UKEI DESC , Z_KOSU DESC "
-                djk_ = gdecTZ_Ukei
+                strSort = " Z_UKEI DESC , Z_KOSU DESC "
+                decTotal = gdecTZ_Ukei
             Case 7
-                s_s = " A_RITU DESC , A_KIN DESC  "
-                djk_ = gdecTA_ritu
+                strSort = " A_RITU DESC , A_KIN DESC  "
+                decTotal = gdecTA_ritu
             Case 8
-                s_s = " A_KIN  DESC　, A_RITU DESC "
-                djk_ = gdecTA_kin
+                strSort = " A_KIN  DESC　, A_RITU DESC "
+                decTotal = gdecTA_kin
         End Select
 
         View = gdtbMain.DefaultView
         dtbSort = gdtbMain.Clone
 
-        View.Sort = s_s  '並び替える列
+        View.Sort = strSort  '並び替える列
 
         For Each drv In View
             'gdtbMain=コピーする元のDataTable
@@ -1765,7 +1765,7 @@ Partial Public Class mFrmMT2501
 
         gdtbMain = dtbSort
 
-        Zon_Line1 = 0
+        decValue = 0
         span = 0
 
         Max = gdtbMain.Rows.Count
@@ -1773,43 +1773,43 @@ Partial Public Class mFrmMT2501
             dRow = gdtbMain.Rows(ii)
             Select Case gintRbn3_Type
                 Case 1
-                    Zon_Line1 = dRow.Item("U_KOSU")
+                    decValue = dRow.Item("U_KOSU")
                 Case 2
-                    Zon_Line1 = dRow.Item("U_URKEI")
+                    decValue = dRow.Item("U_URKEI")
                 Case 3
-                    Zon_Line1 = dRow.Item("S_KOSU")
+                    decValue = dRow.Item("S_KOSU")
                 Case 4
-                    Zon_Line1 = dRow.Item("S_UKEI")
+                    decValue = dRow.Item("S_UKEI")
                 Case 5
-                    Zon_Line1 = dRow.Item("Z_KOSU")
+                    decValue = dRow.Item("Z_KOSU")
                 Case 6
-                    Zon_Line1 = dRow.Item("Z_UKEI")
+                    decValue = dRow.Item("Z_UKEI")
                 Case 7
-                    Zon_Line1 = dRow.Item("A_RITU")
+                    decValue = dRow.Item("A_RITU")
                 Case 8
-                    Zon_Line1 = dRow.Item("A_KIN")
+                    decValue = dRow.Item("A_KIN")
 
             End Select
             '
-            If Zon_Line1 <= 0 Then
+            If decValue <= 0 Then
                 dRow.Item("Y_RANKU") = 0
             Else
                 ' Margin rate again ranks by row count; the worked numbers are in subたてランク処理.
                 If gintRbn3_Type = 7 Then
-                    djk_Line = (djk_ * (100 - rank_a)) / 100
-                    Zon_Line2 = (djk_ * (rank_b)) / 100
+                    decLineA = (decTotal * (100 - rank_a)) / 100
+                    decLineB = (decTotal * (rank_b)) / 100
                     span = span + 1
                 Else
-                    djk_Line = (djk_ * (rank_a)) / 100
-                    Zon_Line2 = (djk_ * (rank_b)) / 100
-                    span = span + Zon_Line1
+                    decLineA = (decTotal * (rank_a)) / 100
+                    decLineB = (decTotal * (rank_b)) / 100
+                    span = span + decValue
                 End If
 
                 dRow.Item("Y_RANKU") = 1
-                If span < Zon_Line2 Then
+                If span < decLineB Then
                     dRow.Item("Y_RANKU") = 2
                 End If
-                If span < djk_Line Then
+                If span < decLineA Then
                     dRow.Item("Y_RANKU") = 3
                 End If
             End If
