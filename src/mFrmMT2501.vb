@@ -2374,8 +2374,8 @@ Partial Public Class mFrmMT2501
     ''' </summary>
     Private Function Fncデータ取得実行() As Boolean
 
-        Dim noB As Integer
-        Dim noS As Integer
+        Dim intToDate As Integer
+        Dim intFromDate As Integer
 
         Fncデータ取得実行 = True
 
@@ -2384,8 +2384,8 @@ Partial Public Class mFrmMT2501
             ' With period type 6 the typed From and To dates bound the period directly, with their
             ' slashes removed, so each becomes its eight digits.
             If gintRbn2_Type = 6 Then
-                noS = Replace(.txt日付From.Text, "/", "")
-                noB = Replace(.txt日付To.Text, "/", "")
+                intFromDate = Replace(.txt日付From.Text, "/", "")
+                intToDate = Replace(.txt日付To.Text, "/", "")
 
             Else
 
@@ -2407,21 +2407,21 @@ Partial Public Class mFrmMT2501
                 Select Case gintRbn2_Type
 
                     Case 1
-                        noS = gobj日付管理.mintStartDate
-                        noB = gobj日付管理.mintStartDate
+                        intFromDate = gobj日付管理.mintStartDate
+                        intToDate = gobj日付管理.mintStartDate
                     Case 2
-                        noS = gobj日付管理.mintStart週日付
-                        noB = gobj日付管理.mintEndDate
+                        intFromDate = gobj日付管理.mintStart週日付
+                        intToDate = gobj日付管理.mintEndDate
 
                     Case 3
-                        noS = gobj日付管理.mintStart月日付
-                        noB = gobj日付管理.mintEndDate
+                        intFromDate = gobj日付管理.mintStart月日付
+                        intToDate = gobj日付管理.mintEndDate
                     Case 4
-                        noS = gobj日付管理.mintStart４半日付
-                        noB = gobj日付管理.mintEndDate
+                        intFromDate = gobj日付管理.mintStart４半日付
+                        intToDate = gobj日付管理.mintEndDate
                     Case 5
-                        noS = gobj日付管理.mintStart年日付
-                        noB = gobj日付管理.mintEndDate
+                        intFromDate = gobj日付管理.mintStart年日付
+                        intToDate = gobj日付管理.mintEndDate
 
                 End Select
             End If
@@ -2514,8 +2514,8 @@ Partial Public Class mFrmMT2501
                 .gParaヒント(8).strHinto = " /*+ INDEX(idotz idotz_idx_3) */ "
                 Call sub集計明細_共通項目作成()
                 .gPara基本(1).blnWhereFlag = True
-                .gPara基本(1).lngFrom = noS
-                .gPara基本(1).lngTo = noB
+                .gPara基本(1).lngFrom = intFromDate
+                .gPara基本(1).lngTo = intToDate
 
                 .gPara基本(10).intGroup = 0
                 .gPara取得(53).blnGetFlag = True
@@ -2552,8 +2552,8 @@ Partial Public Class mFrmMT2501
                 .gParaヒント(8).strHinto = " /*+ INDEX(idotz idotz_idx_3) */ "
                 Call sub集計明細_共通項目作成()
                 .gPara基本(1).blnWhereFlag = True
-                .gPara基本(1).lngFrom = noS
-                .gPara基本(1).lngTo = noB
+                .gPara基本(1).lngFrom = intFromDate
+                .gPara基本(1).lngTo = intToDate
                 .gPara基本(10).intGroup = 0
                 .gPara取得(51).blnGetFlag = True
                 .gPara明細(1).blnGetFlag = True
@@ -2595,8 +2595,8 @@ Partial Public Class mFrmMT2501
                 ' Stock is not limited to the period because the date filter is off. From and To
                 ' are still set to the period end.
                 .gPara基本(1).blnWhereFlag = False
-                .gPara基本(1).lngFrom = noB
-                .gPara基本(1).lngTo = noB
+                .gPara基本(1).lngFrom = intToDate
+                .gPara基本(1).lngTo = intToDate
 
                 .gPara基本(10).intGroup = 0
                 .gPara取得(41).blnGetFlag = True
