@@ -584,11 +584,7 @@ Public Class FrmMT2501_分析表示
 
             ' The file name is relative, so it resolves against the current working directory.
             ' When gintSYS_TYPE is not 0, it goes under a per-user folder named from gstrUSER_ID.
-            If gobjCommDB.gintSYS_TYPE = 0 Then
-                bm.Save("ScreenImage.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-            Else
-                bm.Save("LOCALUSER\" & gobjCommDB.gstrUSER_ID & "\" & "ScreenImage.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-            End If
+            bm.Save(gfncScreenImage_File(), System.Drawing.Imaging.ImageFormat.Bmp)
 
         Else
             Return

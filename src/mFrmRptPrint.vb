@@ -21,7 +21,7 @@ Public Class mFrmRptPrint
 
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         If gintPrintType = 4 Then
-            Dim strFile As String = If(gobjCommDB.gintSYS_TYPE = 0, "ScreenImage.bmp", "LOCALUSER\" & gobjCommDB.gstrUSER_ID & "\ScreenImage.bmp")
+            Dim strFile As String = gfncScreenImage_File()
             If IO.File.Exists(strFile) Then
                 Using img As Image = Image.FromFile(IO.Path.GetFullPath(strFile)), pd As New Drawing.Printing.PrintDocument
                     pd.PrinterSettings.PrinterName = fncPrinter()

@@ -145,4 +145,9 @@ Public Module modMT2501
     Public gcolBＣＳＶ As Color = Color.Plum
     Public gcolFＣＳＶ As Color = Color.Black
 
+    ''' <summary>The file that the analysis display saves its screen image to and F12 プリント prints.</summary>
+    Public Function gfncScreenImage_File() As String
+        Return If(gobjCommDB.gintSYS_TYPE = 0, "ScreenImage.bmp", "LOCALUSER\" & gobjCommDB.gstrUSER_ID & "\ScreenImage.bmp")
+    End Function
+
 End Module
